@@ -11,8 +11,13 @@ Module modMain
     Public res As Resources.ResourceManager 'RES FILE
 
     Sub Init()
-
+        Lang = If(Globalization.CultureInfo.CurrentUICulture.TwoLetterISOLanguageName = "pl", "PL", "EN")
+        res = My.Resources.ResourceManager
     End Sub
+
+    Function GetStringMsg(ByVal name As String) As String
+        Return res.GetString(name & "_" & Lang)
+    End Function
 
     Function DeviceShow(ByVal device As mireZa) As Boolean
         If (device.Manuf And &HFF00) = &H8200 Then Return True
