@@ -100,7 +100,7 @@ Module modMain
         If ReadByHandle(handle) <> 2 Then Return False
         ReDim value(1)
         value = CharacteristicValue
-        EnergyFactor = BitConverter.ToUInt16(value, 0) And &H3FF
+        EnergyFactor = BitConverter.ToUInt16(value, 0) And &H3FFF
         EnergyUnit = value(1) >> 6
         total = ReadEepromData(now, data)
         If ClearEepromData(Date.Now) = False Then Return False
