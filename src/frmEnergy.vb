@@ -786,6 +786,9 @@ Public Class frmEnergy
                 Case 3
                     lblScale.Text = "50 kW"
                     ScaleFactor = 1 / 5
+                Case 4
+                    lblScale.Text = "100 kW"
+                    ScaleFactor = 1 / 10
             End Select
         Else
             Select Case Unit
