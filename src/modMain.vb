@@ -30,12 +30,14 @@ Module modMain
             frmScan.ShowAction(False)
             frmEnergy.DeviceName = CurrDevice.Name
             frmEnergy.ShowDialog()
+            frmEnergy.Dispose()
         End If
     End Sub
 
     Sub FileClick(ByVal devName As String)
         frmEnergy.DeviceName = devName
         frmEnergy.ShowDialog()
+        frmEnergy.Dispose()
     End Sub
 
     Sub FileExport(ByVal devName As String, ByVal csvFile As String)
