@@ -114,7 +114,7 @@ Module modMain
 
         If total = 0 Then
             MsgBox(GetStringMsg("no_data"), vbCritical)
-            Return True
+            Return IO.Directory.Exists(FilePath & "/" & CurrDevice.Name)
         End If
 
         fName = FilePath & "/" & CurrDevice.Name

@@ -29,6 +29,15 @@ Public Class ReadingTests
     End Sub
 
     <Fact>
+    Sub DeviceClick_OnAnEmptyMeterWithNoSavedLogOnlySaysNoData()
+        Scratch()
+        WriteMeter("E2", Memory(&H8201, 1000, Nothing))
+        CurrDevice = ScanDevices()(0)
+        Dim forms = Modal(AddressOf DeviceClick)
+        Assert.IsNotType(Of frmEnergy)(Assert.Single(forms))
+    End Sub
+
+    <Fact>
     Sub ReadEepromData_TakesTheStartFromNowWhereNeverSet()
         Scratch()
         WriteMeter("E3", Memory(&H8201, 1000, Nothing, {1, 1, 20, 0, 3000}, {2, 1, 20, 0, 3000}, {3, 1, 20, 0, 3000}))
