@@ -116,8 +116,8 @@ Public Class frmEnergy
 
         ' The logo is optional. A taller one is cut to the title panel's height, a smaller one is
         ' centred in it, and it sits 10 px from the right edge.
-        If File.Exists(ExeLoc + "\logo.png") Then
-            picLogo.Image = New Bitmap(ExeLoc + "\logo.png")
+        If File.Exists(Path.Combine(ExeLoc, "logo.png")) Then
+            picLogo.Image = New Bitmap(Path.Combine(ExeLoc, "logo.png"))
             If picLogo.Height <= pnlTitle.Height Then
                 picLogo.Top = (pnlTitle.Height - picLogo.Height) / 2
             Else
@@ -270,7 +270,7 @@ Public Class frmEnergy
             ' ImpFactor. At 1000 imp/kWh and ScaleFactor 1, a reading of 50 gives 120 px, which is
             ' 3 kW at 40 px per kW.
             If Y1 = -1 Then Y1 = lastValue Else Y1 = Y1 * ScaleFactor * 2400 / ImpFactor : lastValue = Y1
-            If Y1 > 796 Then Y1 = 796
+            If Y1 > 399 Then Y1 = 399
             Dim x As Integer = i / 2
             ' Odd minutes are held in Y2, and each even minute draws the average of itself and the
             ' minute before at column i / 2, so two minutes share one column.
