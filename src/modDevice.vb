@@ -53,17 +53,19 @@ Module modDevice
     ''' </summary>
     Sub SaveCsvFile(ByVal folder As String, ByVal data() As Byte, ByVal total As UInteger, ByVal manuf As UShort)
         Dim time As New Date(2000 + data(&H24), data(&H25), data(&H26), data(&H27), data(&H28), 0)
-        Dim fName As String = "", battery As Integer = -1, temperature As Integer
+        Dim fName As String = "", day As String, battery As Integer = -1, mV As Integer, temperature As Integer
         Dim sWrite As IO.StreamWriter = Nothing
         For address = &H100 To &H100 + CInt(total) - 11 Step 11
-            If fName <> folder & "/" & time.ToString("yyyy_MM_dd") & ".csv" Then
+            day = folder & "/" & time.ToString("yyyy_MM_dd") & ".csv"
+            If fName <> day Then
                 If sWrite IsNot Nothing Then sWrite.Close()
-                fName = folder & "/" & time.ToString("yyyy_MM_dd") & ".csv"
+                fName = day
                 sWrite = New IO.StreamWriter(fName, True)
                 battery = -1
             End If
-            If BitConverter.ToUInt16(data, address + 9) <> battery Then
-                battery = BitConverter.ToUInt16(data, address + 9)
+            mV = BitConverter.ToUInt16(data, address + 9)
+            If mV <> battery Then
+                battery = mV
                 sWrite.WriteLine(time.ToString("HH:mm") & ";9;" & battery)
             End If
             temperature = data(address + 6)
