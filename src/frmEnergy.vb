@@ -144,8 +144,9 @@ Public Class frmEnergy
 
         Array.Sort(Of String)(Files)
 
-        ' An empty folder makes this -1, and indexing Files then throws.
+        ' An empty folder has no day to show, so the form closes.
         fileIndex = Files.Length - 1
+        If fileIndex < 0 Then Close() : Exit Sub
         readData(Files(fileIndex))
         Dim currentFile As Date = getDate(Files(fileIndex))
         lblDate.Text = currentFile.ToString("dd-MM-yyyy")

@@ -11,6 +11,8 @@ Public Class ChartTests
         For Each day In {"2026_02_27", "2026_03_01", "2026_03_02"}
             WriteLog("L1", day, Rows)
         Next
+        IO.Directory.CreateDirectory(IO.Path.Combine(FilePath, "L0"))
+        Assert.Empty(Modal(Sub() FileClick("L0")))
         Assert.Equal(1, Opened("L1",
             Sub(chart)
                 Assert.Equal("L1", chart.Text)
