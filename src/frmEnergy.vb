@@ -177,6 +177,8 @@ Public Class frmEnergy
         MaxValue = 0
         ' The start value is above most per-minute readings, so the first accepted row lowers it.
         MinValue = 30000
+        ' A day with no accepted row, or with a counter reset, keeps nothing of the previous day.
+        LastPoint = 0 : FirstPoint = 0 : startValue = 0 : TotalValue = 0 : AvgValue = 0
         Dim FirstDate As DateTime
         Dim LastDate As DateTime
         Dim LastEnergy As UInt64
@@ -237,7 +239,7 @@ Public Class frmEnergy
             Return True
         End If
         ' A counter that is lower at the end than at the start gives no total. False is returned
-        ' and TotalValue and AvgValue keep their earlier values.
+        ' and TotalValue and AvgValue stay zero.
         If startValue > LastEnergy Then Return False
         TotalValue = LastEnergy - startValue
         If (LastDate - FirstDate).TotalHours > 0 Then

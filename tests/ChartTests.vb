@@ -1,16 +1,26 @@
 Public Class ChartTests
-    Shared ReadOnly Rows As String() = {"10:00;9;3000", "10:00;2;500;7;21;30;1000;0", "10:01;2;507;8;21;30;1000;0"}
+    Shared ReadOnly Rows As String() = {"10:00;9;3000", "10:00;2;500;7;21;30;1000;0", "10:01;2;2507;8;21;30;1000;0"}
 
     Private Shared Function Opened(ByVal name As String, ByVal check As Action(Of frmEnergy)) As Integer
         Return Modal(Sub() FileClick(name), Sub(f) check(DirectCast(f, frmEnergy))).Count
     End Function
 
+    ''' <summary>
+    ''' Whether the 720 px chart shows text where DrawInfo draws the figure at offset from its centre.
+    ''' </summary>
+    Private Shared Function Shows(ByVal chart As frmEnergy, ByVal text As String, ByVal offset As Integer) As Boolean
+        Dim shown = DirectCast(chart.picChart1.Image, Bitmap), expected = My.Resources.scale_m, x = 396 + offset
+        Graphics.FromImage(expected).DrawString(text, New Font("Tahoma", 10), Brushes.Black, New RectangleF(x, 24, 200, 30), New StringFormat)
+        Return Enumerable.Range(x, 100).All(Function(px) Enumerable.Range(24, 30).All(Function(py) shown.GetPixel(px, py) = expected.GetPixel(px, py)))
+    End Function
+
     <Fact>
     Sub FileClick_OpensTheNewestDayAndStepsBetweenDays()
         Scratch()
-        For Each day In {"2026_02_27", "2026_03_01", "2026_03_02"}
+        For Each day In {"2026_02_27", "2026_03_02"}
             WriteLog("L1", day, Rows)
         Next
+        WriteLog("L1", "2026_03_01", Rows(0))
         IO.Directory.CreateDirectory(IO.Path.Combine(FilePath, "L0"))
         Assert.Empty(Modal(Sub() FileClick("L0")))
         Assert.Equal(1, Opened("L1",
@@ -21,6 +31,7 @@ Public Class ChartTests
                 Assert.Equal("02-03-2026", chart.lblDate.Text)
                 Click(chart.picBack)
                 Assert.Equal("01-03-2026", chart.lblDate.Text)
+                Assert.True(Shows(chart, "min= 0.0 kW", -240) AndAlso Shows(chart, "∑= 0.0 kWh", 180))
                 Click(chart.picFBack)
                 Assert.Equal("27-02-2026", chart.lblDate.Text)
                 Click(chart.picFNext)
