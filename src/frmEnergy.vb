@@ -606,11 +606,11 @@ Public Class frmEnergy
                 g.DrawString("∑= " + (TotalValue / ImpFactor).ToString("#0.0") + " kWh", FontDesc, b, posX, drawFormat)
             Case 1
                 posX.X = 36 + width / 2 - 240
-                g.DrawString("min= " + (MinValue / (ImpFactor)).ToString("#0.00") + " m³/h", FontDesc, b, posX, drawFormat)
+                g.DrawString("min= " + (MinValue / (ImpFactor / 60)).ToString("#0.00") + " m³/h", FontDesc, b, posX, drawFormat)
                 posX.X = 36 + width / 2 - 100
                 g.DrawString("avg= " + (AvgValue / (ImpFactor)).ToString("#0.00") + " m³/h", FontDesc, b, posX, drawFormat)
                 posX.X = 36 + width / 2 + 40
-                g.DrawString("max= " + (MaxValue / (ImpFactor)).ToString("#0.00") + " m³/h", FontDesc, b, posX, drawFormat)
+                g.DrawString("max= " + (MaxValue / (ImpFactor / 60)).ToString("#0.00") + " m³/h", FontDesc, b, posX, drawFormat)
                 posX.X = 36 + width / 2 + 180
                 g.DrawString("∑= " + (TotalValue / ImpFactor).ToString("#0.00") + " m³", FontDesc, b, posX, drawFormat)
             Case Else

@@ -70,6 +70,7 @@ Public Class ChartTests
             Sub(chart)
                 Click(chart.lblImp)
                 Assert.Equal({"1 m³/h", "100 imp/m³"}, {chart.lblScale.Text, chart.lblImp.Text})
+                Assert.True(Shows(chart, "min= " & 4.2.ToString("#0.00") & " m³/h", -240))
             End Sub)
     End Sub
 
