@@ -56,33 +56,37 @@ Module modMain
             sWrite.WriteLine("timestamp; total_usage; power; temperature; light_level; enter constant; unit; battery")
         End If
 
-        For Each iFile In aFiles
-            If InStr(iFile, ".csv") > 0 Then
-                dName = getDate(iFile)
-                eTime = dName.ToString("yyyy-MM-dd ") 'time stamp
-                FileOpen(1, iFile, OpenMode.Input)
-                Do While Not EOF(1)
-                    line = LineInput(1)
-                    data = line.Split(New Char() {";"c})
-                    If data.Length >= 3 Then
-                        Try
-                            If data(1) = 2 Then
-                                If data.Length = 8 Then
-                                    line = eTime + data(0) + ";" + data(2) + ";" + data(3) + ";" + data(4) + ";" + data(5) + ";" + data(6) + ";" + data(7) + ";" + (total / 1000).ToString()
-                                    sWrite.WriteLine(line)
+        ' Closed also when a file name or an input file fails, so that what was written is kept.
+        Try
+            For Each iFile In aFiles
+                If InStr(iFile, ".csv") > 0 Then
+                    dName = getDate(iFile)
+                    eTime = dName.ToString("yyyy-MM-dd ") 'time stamp
+                    FileOpen(1, iFile, OpenMode.Input)
+                    Do While Not EOF(1)
+                        line = LineInput(1)
+                        data = line.Split(New Char() {";"c})
+                        If data.Length >= 3 Then
+                            Try
+                                If data(1) = 2 Then
+                                    If data.Length = 8 Then
+                                        line = eTime + data(0) + ";" + data(2) + ";" + data(3) + ";" + data(4) + ";" + data(5) + ";" + data(6) + ";" + data(7) + ";" + (total / 1000).ToString()
+                                        sWrite.WriteLine(line)
+                                    End If
+                                ElseIf data(1) = 9 Then
+                                    total = Val(data(2))
                                 End If
-                            ElseIf data(1) = 9 Then
-                                total = Val(data(2))
-                            End If
-                        Catch ex As Exception
+                            Catch ex As Exception
 
-                        End Try
-                    End If
-                Loop
-                FileClose(1)
-            End If
-        Next
-        sWrite.Close()
+                            End Try
+                        End If
+                    Loop
+                    FileClose(1)
+                End If
+            Next
+        Finally
+            sWrite.Close()
+        End Try
     End Sub
 
     Private Function getDate(ByVal file As String) As Date
