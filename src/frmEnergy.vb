@@ -50,7 +50,7 @@ Public Class frmEnergy
         My.Settings.Save()
     End Sub
 
-    Private Sub frmChart_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmEnergy_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim ExeLoc As String = New FileInfo(Application.ExecutablePath).DirectoryName
         pnlTitle.BackColor = Color.FromArgb(51, 56, 60)
         lblDay.BackColor = Color.FromArgb(206, 241, 237)
@@ -130,14 +130,14 @@ Public Class frmEnergy
         End If
     End Sub
 
-    Private Sub frmChart_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Resize
+    Private Sub frmEnergy_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Resize
         pnlTitle.Width = Me.Width
         If picLogo.Visible = True Then
             picLogo.Left = Me.Width - picLogo.Width - 10
         End If
     End Sub
 
-    Private Sub frmChart_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+    Private Sub frmEnergy_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         ' Names end in a zero-padded year_month_day date before ".csv" (see getDate), so sorting
         ' puts the days in date order and the last index is the newest day.
         Files = IO.Directory.GetFiles(FilePath & "\" & DeviceName, "*.csv")
@@ -148,9 +148,9 @@ Public Class frmEnergy
         fileIndex = Files.Length - 1
         If fileIndex < 0 Then Close() : Exit Sub
         readData(Files(fileIndex))
-        Dim currentFile As Date = getDate(Files(fileIndex))
-        lblDate.Text = currentFile.ToString("dd-MM-yyyy")
-        lblDay.Text = (currentFile.ToString("dddd"))
+        Dim currentDay As Date = getDate(Files(fileIndex))
+        lblDate.Text = currentDay.ToString("dd-MM-yyyy")
+        lblDay.Text = (currentDay.ToString("dddd"))
         Me.Text = DeviceName
         paintChart()
     End Sub
@@ -160,8 +160,8 @@ Public Class frmEnergy
         ' year, month and day. A non-numeric part becomes 0 through Val and the DateTime
         ' constructor throws.
         Dim dateStr As String = file.Substring(file.Length - 14, 10)
-        Dim DATE_ As String() = Split(dateStr, "_")
-        getDate = New DateTime(Val(DATE_(0)), Val(DATE_(1)), Val(DATE_(2)))
+        Dim parts As String() = Split(dateStr, "_")
+        getDate = New DateTime(Val(parts(0)), Val(parts(1)), Val(parts(2)))
     End Function
 
     Private Function readData(ByVal file As String) As Boolean
@@ -198,18 +198,18 @@ Public Class frmEnergy
                     ' non-numeric field throws and the Catch skips the row.
                     If columns(1) = 2 Then 'COMPRESS DATA
                         If columns.Length >= 8 Then
-                            Dim temp As DateTime = DateTime.Parse(columns(0))
+                            Dim rowTime As DateTime = DateTime.Parse(columns(0))
                             ' Minute of the day, 0 to 1439, used as the EnergyTab index.
-                            point = temp.Minute + temp.Hour * 60
+                            point = rowTime.Minute + rowTime.Hour * 60
                             ' First is a local, so it starts False on each call and the first
                             ' accepted row of each file sets the baseline.
                             If First = False Then
-                                FirstDate = temp
+                                FirstDate = rowTime
                                 startValue = UInt64.Parse(columns(2))
                                 FirstPoint = point
                                 First = True
                             End If
-                            LastDate = temp
+                            LastDate = rowTime
                             LastEnergy = UInt64.Parse(columns(2))
                             ' Assigning the parsed value to a Short throws above 32767. The Catch
                             ' then drops the rest of the row, but LastDate and LastEnergy already
@@ -218,7 +218,7 @@ Public Class frmEnergy
                             ' Later rows in the same hour overwrite this entry, so each slot ends
                             ' with the last counter reading of that hour. Zero means the hour had
                             ' no row.
-                            SumEnergyTab(temp.Hour) = UInt32.Parse(columns(2))
+                            SumEnergyTab(rowTime.Hour) = UInt32.Parse(columns(2))
                             LastPoint = point
                             If EnergyTab(point) > MaxValue Then MaxValue = EnergyTab(point)
                             If EnergyTab(point) < MinValue Then MinValue = EnergyTab(point)
@@ -368,7 +368,7 @@ Public Class frmEnergy
         Dim FontDesc As Font = New Font("Arial", 8)
         Dim b As New SolidBrush(Color.Black)
         Dim drawFormat As New StringFormat
-        Dim is360degrees As Boolean
+        Dim nineLabels As Boolean
         Dim posX As New RectangleF(2, 0, 100, 30)
         Dim pBlack1Fine1 As Pen = New Pen(Color.Black, 1)
         Dim scale(8) As String
@@ -385,7 +385,7 @@ Public Class frmEnergy
                         scale(1) = "2"
                         scale(2) = "3"
                         scale(3) = "4"
-                        is360degrees = False
+                        nineLabels = False
                     Case 1
                         scale(0) = "1"
                         scale(1) = "2"
@@ -396,7 +396,7 @@ Public Class frmEnergy
                         scale(6) = "7"
                         scale(7) = "8"
                         scale(8) = "9"
-                        is360degrees = True
+                        nineLabels = True
                     Case 2
                         scale(0) = "2"
                         scale(1) = "4"
@@ -407,7 +407,7 @@ Public Class frmEnergy
                         scale(6) = "14"
                         scale(7) = "16"
                         scale(8) = "18"
-                        is360degrees = True
+                        nineLabels = True
                     Case 3
                         scale(0) = "5"
                         scale(1) = "10"
@@ -418,7 +418,7 @@ Public Class frmEnergy
                         scale(6) = "35"
                         scale(7) = "40"
                         scale(8) = "45"
-                        is360degrees = True
+                        nineLabels = True
                     Case 4
                         scale(0) = "10"
                         scale(1) = "20"
@@ -429,7 +429,7 @@ Public Class frmEnergy
                         scale(6) = "70"
                         scale(7) = "80"
                         scale(8) = "90"
-                        is360degrees = True
+                        nineLabels = True
                 End Select
             Case 1
                 posX.X = 20
@@ -444,7 +444,7 @@ Public Class frmEnergy
                         scale(1) = "0.4"
                         scale(2) = "0.6"
                         scale(3) = "0.8"
-                        is360degrees = False
+                        nineLabels = False
                     Case 1
                         scale(0) = "0.2"
                         scale(1) = "0.4"
@@ -455,7 +455,7 @@ Public Class frmEnergy
                         scale(6) = "1.4"
                         scale(7) = "1.6"
                         scale(8) = "1.8"
-                        is360degrees = True
+                        nineLabels = True
                     Case 2
                         scale(0) = "0.5"
                         scale(1) = "1.0"
@@ -466,7 +466,7 @@ Public Class frmEnergy
                         scale(6) = "3.5"
                         scale(7) = "4.0"
                         scale(8) = "4.5"
-                        is360degrees = True
+                        nineLabels = True
                     Case 3
                         scale(0) = "1"
                         scale(1) = "2"
@@ -477,7 +477,7 @@ Public Class frmEnergy
                         scale(6) = "7"
                         scale(7) = "8"
                         scale(8) = "9"
-                        is360degrees = True
+                        nineLabels = True
                     Case 4
                         scale(0) = "2"
                         scale(1) = "4"
@@ -488,7 +488,7 @@ Public Class frmEnergy
                         scale(6) = "14"
                         scale(7) = "16"
                         scale(8) = "18"
-                        is360degrees = True
+                        nineLabels = True
                 End Select
             Case Else
                 posX.X = 12
@@ -503,7 +503,7 @@ Public Class frmEnergy
                         scale(1) = "2"
                         scale(2) = "3"
                         scale(3) = "4"
-                        is360degrees = False
+                        nineLabels = False
                     Case 1
                         scale(0) = "1"
                         scale(1) = "2"
@@ -514,7 +514,7 @@ Public Class frmEnergy
                         scale(6) = "7"
                         scale(7) = "8"
                         scale(8) = "9"
-                        is360degrees = True
+                        nineLabels = True
                     Case 2
                         scale(0) = "2"
                         scale(1) = "4"
@@ -525,7 +525,7 @@ Public Class frmEnergy
                         scale(6) = "14"
                         scale(7) = "16"
                         scale(8) = "18"
-                        is360degrees = True
+                        nineLabels = True
                     Case 3
                         scale(0) = "5"
                         scale(1) = "10"
@@ -536,7 +536,7 @@ Public Class frmEnergy
                         scale(6) = "35"
                         scale(7) = "40"
                         scale(8) = "45"
-                        is360degrees = True
+                        nineLabels = True
                     Case 4
                         scale(0) = "10"
                         scale(1) = "20"
@@ -547,14 +547,14 @@ Public Class frmEnergy
                         scale(6) = "70"
                         scale(7) = "80"
                         scale(8) = "90"
-                        is360degrees = True
+                        nineLabels = True
                 End Select
         End Select
         posX.X = 16
         posX.Y = 395
         ' Scales 1 to 4 get nine labels every 40 px, and scale 0 gets four labels every 80 px. The
         ' full scale is 400 px.
-        If is360degrees Then
+        If nineLabels Then
             g.DrawString(scale(0), FontDesc, b, posX, drawFormat)
             posX.Y = 355
             g.DrawString(scale(1), FontDesc, b, posX, drawFormat)
@@ -672,9 +672,9 @@ Public Class frmEnergy
             fileIndex = 0
         End If
         readData(Files(fileIndex))
-        Dim currentFile As Date = getDate(Files(fileIndex))
-        lblDate.Text = currentFile.ToString("dd-MM-yyyy")
-        lblDay.Text = (currentFile.ToString("dddd"))
+        Dim currentDay As Date = getDate(Files(fileIndex))
+        lblDate.Text = currentDay.ToString("dd-MM-yyyy")
+        lblDay.Text = (currentDay.ToString("dddd"))
 
         paintChart()
     End Sub
@@ -684,9 +684,9 @@ Public Class frmEnergy
         If fileIndex = Files.Length - 1 Then Exit Sub
         fileIndex += 1
         readData(Files(fileIndex))
-        Dim currentFile As Date = getDate(Files(fileIndex))
-        lblDate.Text = currentFile.ToString("dd-MM-yyyy")
-        lblDay.Text = (currentFile.ToString("dddd"))
+        Dim currentDay As Date = getDate(Files(fileIndex))
+        lblDate.Text = currentDay.ToString("dd-MM-yyyy")
+        lblDay.Text = (currentDay.ToString("dddd"))
         paintChart()
     End Sub
 
@@ -699,9 +699,9 @@ Public Class frmEnergy
             fileIndex = Files.Length - 1
         End If
         readData(Files(fileIndex))
-        Dim currentFile As Date = getDate(Files(fileIndex))
-        lblDate.Text = currentFile.ToString("dd-MM-yyyy")
-        lblDay.Text = (currentFile.ToString("dddd"))
+        Dim currentDay As Date = getDate(Files(fileIndex))
+        lblDate.Text = currentDay.ToString("dd-MM-yyyy")
+        lblDay.Text = (currentDay.ToString("dddd"))
         paintChart()
     End Sub
 
