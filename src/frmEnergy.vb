@@ -69,7 +69,7 @@ Public Class frmEnergy
             ' little-endian on x86. The low 14 bits give the pulse constant and the top two bits
             ' of the second byte give the unit code. Example: bytes E8 43 give 1000 with unit 1. A
             ' file shorter than two bytes throws.
-            ImpFactor = (BitConverter.ToUInt16(data, 0) And 16383).ToString
+            ImpFactor = BitConverter.ToUInt16(data, 0) And 16383
             Unit = data(1) >> 6
             Select Case Unit
                 Case 0
@@ -150,7 +150,7 @@ Public Class frmEnergy
         readData(Files(fileIndex))
         Dim currentDay As Date = getDate(Files(fileIndex))
         lblDate.Text = currentDay.ToString("dd-MM-yyyy")
-        lblDay.Text = (currentDay.ToString("dddd"))
+        lblDay.Text = currentDay.ToString("dddd")
         Me.Text = DeviceName
         paintChart()
     End Sub
@@ -258,7 +258,6 @@ Public Class frmEnergy
     End Sub
 
     Private Sub paintChart2(ByRef pic As PictureBox)
-        Dim ExeLoc As String = New FileInfo(Application.ExecutablePath).DirectoryName
         Dim pRed250Size1 As Pen = New Pen(Color.FromArgb(250, 98, 0), 1)
         ' Each read of a resource property returns a new Bitmap, so every chart is drawn on a
         ' fresh copy of the empty scale.
@@ -291,7 +290,6 @@ Public Class frmEnergy
     End Sub
 
     Private Sub paintChart2_gaz(ByRef pic As PictureBox)
-        Dim ExeLoc As String = New FileInfo(Application.ExecutablePath).DirectoryName
         Dim chartBmp As Bitmap = My.Resources.scale_m
         Dim g As Graphics = Graphics.FromImage(chartBmp)
         DrawScale(g)
@@ -299,7 +297,7 @@ Public Class frmEnergy
         ' The first hour with data is measured from the day's first reading. Hours with no row do
         ' not move the baseline. A counter that drops gets no bar but becomes the new baseline.
         Dim lastValue As Integer = startValue
-        For i As Integer = 0 To 23 Step 1
+        For i As Integer = 0 To 23
             If SumEnergyTab(i) > 0 Then
                 If SumEnergyTab(i) >= lastValue Then
                     Y1 = SumEnergyTab(i) - lastValue
@@ -320,7 +318,6 @@ Public Class frmEnergy
     End Sub
 
     Private Sub paintChart1(ByRef pic As PictureBox)
-        Dim ExeLoc As String = New FileInfo(Application.ExecutablePath).DirectoryName
         Dim pRed250Size1 As Pen = New Pen(Color.FromArgb(250, 98, 0), 1)
         Dim chartBmp As Bitmap = My.Resources.scale_h
         Dim g As Graphics = Graphics.FromImage(chartBmp)
@@ -342,13 +339,12 @@ Public Class frmEnergy
     End Sub
 
     Private Sub paintChart1_gaz(ByRef pic As PictureBox)
-        Dim ExeLoc As String = New FileInfo(Application.ExecutablePath).DirectoryName
         Dim chartBmp As Bitmap = My.Resources.scale_h
         Dim g As Graphics = Graphics.FromImage(chartBmp)
         DrawScale(g)
         Dim Y1 As Integer
         Dim lastValue As Integer = startValue
-        For i As Integer = 0 To 23 Step 1
+        For i As Integer = 0 To 23
             If SumEnergyTab(i) > 0 Then
                 If SumEnergyTab(i) >= lastValue Then
                     Y1 = SumEnergyTab(i) - lastValue
@@ -599,7 +595,7 @@ Public Class frmEnergy
                 g.DrawString("min= " + (MinValue / (ImpFactor / 60)).ToString("#0.0") + " kW", FontDesc, b, posX, drawFormat)
                 posX.X = 36 + width / 2 - 100
                 ' AvgValue is pulses per hour, so dividing by the constant gives kW directly.
-                g.DrawString("avg= " + (AvgValue / (ImpFactor)).ToString("#0.0") + " kW", FontDesc, b, posX, drawFormat)
+                g.DrawString("avg= " + (AvgValue / ImpFactor).ToString("#0.0") + " kW", FontDesc, b, posX, drawFormat)
                 posX.X = 36 + width / 2 + 40
                 g.DrawString("max= " + (MaxValue / (ImpFactor / 60)).ToString("#0.0") + " kW", FontDesc, b, posX, drawFormat)
                 posX.X = 36 + width / 2 + 180
@@ -608,7 +604,7 @@ Public Class frmEnergy
                 posX.X = 36 + width / 2 - 240
                 g.DrawString("min= " + (MinValue / (ImpFactor / 60)).ToString("#0.00") + " m³/h", FontDesc, b, posX, drawFormat)
                 posX.X = 36 + width / 2 - 100
-                g.DrawString("avg= " + (AvgValue / (ImpFactor)).ToString("#0.00") + " m³/h", FontDesc, b, posX, drawFormat)
+                g.DrawString("avg= " + (AvgValue / ImpFactor).ToString("#0.00") + " m³/h", FontDesc, b, posX, drawFormat)
                 posX.X = 36 + width / 2 + 40
                 g.DrawString("max= " + (MaxValue / (ImpFactor / 60)).ToString("#0.00") + " m³/h", FontDesc, b, posX, drawFormat)
                 posX.X = 36 + width / 2 + 180
@@ -658,7 +654,7 @@ Public Class frmEnergy
         readData(Files(fileIndex))
         Dim currentDay As Date = getDate(Files(fileIndex))
         lblDate.Text = currentDay.ToString("dd-MM-yyyy")
-        lblDay.Text = (currentDay.ToString("dddd"))
+        lblDay.Text = currentDay.ToString("dddd")
 
         paintChart()
     End Sub
@@ -674,7 +670,7 @@ Public Class frmEnergy
         readData(Files(fileIndex))
         Dim currentDay As Date = getDate(Files(fileIndex))
         lblDate.Text = currentDay.ToString("dd-MM-yyyy")
-        lblDay.Text = (currentDay.ToString("dddd"))
+        lblDay.Text = currentDay.ToString("dddd")
 
         paintChart()
     End Sub
@@ -686,7 +682,7 @@ Public Class frmEnergy
         readData(Files(fileIndex))
         Dim currentDay As Date = getDate(Files(fileIndex))
         lblDate.Text = currentDay.ToString("dd-MM-yyyy")
-        lblDay.Text = (currentDay.ToString("dddd"))
+        lblDay.Text = currentDay.ToString("dddd")
         paintChart()
     End Sub
 
@@ -701,7 +697,7 @@ Public Class frmEnergy
         readData(Files(fileIndex))
         Dim currentDay As Date = getDate(Files(fileIndex))
         lblDate.Text = currentDay.ToString("dd-MM-yyyy")
-        lblDay.Text = (currentDay.ToString("dddd"))
+        lblDay.Text = currentDay.ToString("dddd")
         paintChart()
     End Sub
 

@@ -47,7 +47,7 @@ Module modMain
         Dim dName As Date
         Dim total As UInteger
         Dim data() As String
-        Dim sWrite As StreamWriter = StreamWriter.Null
+        Dim sWrite As StreamWriter
         Array.Sort(aFiles)
         sWrite = New StreamWriter(csvFile, False)
         If Lang = "PL" Then
@@ -104,7 +104,6 @@ Module modMain
         value = New Byte() {&H7, &H1, &H20, &H0}
         If WriteAck(handle, value, 3000) <> 1 Then Return False
         If ReadByHandle(handle) <> 2 Then Return False
-        ReDim value(1)
         value = CharacteristicValue
         EnergyFactor = BitConverter.ToUInt16(value, 0) And &H3FFF
         EnergyUnit = value(1) >> 6
