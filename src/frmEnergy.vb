@@ -55,10 +55,10 @@ Public Class frmEnergy
         pnlTitle.BackColor = Color.FromArgb(51, 56, 60)
         lblDay.BackColor = Color.FromArgb(206, 241, 237)
         lblDate.BackColor = Color.FromArgb(206, 241, 237)
-        picBack.BackColor = Color.FromArgb(27, 198, 180)
-        picNext.BackColor = Color.FromArgb(27, 198, 180)
-        picFBack.BackColor = Color.FromArgb(27, 198, 180)
-        picFNext.BackColor = Color.FromArgb(27, 198, 180)
+        picBack.BackColor = FindColor
+        picNext.BackColor = FindColor
+        picFBack.BackColor = FindColor
+        picFNext.BackColor = FindColor
         ImpConst = My.Settings.imp_const
         ScaleChart = My.Settings.scale_chart
         Dim fname As String = FilePath & "/" & DeviceName & "/unit.bin"
@@ -588,41 +588,41 @@ Public Class frmEnergy
         posX.Y = 24
         Select Case Unit
             Case 0
-                ' The four figures sit at fixed offsets around the chart centre, 36 + width / 2.
-                posX.X = 36 + width / 2 - 240
+                ' The four figures sit at fixed offsets around the chart centre, Xo + width / 2.
+                posX.X = Xo + width / 2 - 240
                 ' Pulses per minute divided by pulses per kWh per minute give kW. Example: 20
                 ' imp/min at 1000 imp/kWh is 20 / 16.67 = 1.2 kW.
                 g.DrawString("min= " + (MinValue / (ImpFactor / 60)).ToString("#0.0") + " kW", FontDesc, b, posX, drawFormat)
-                posX.X = 36 + width / 2 - 100
+                posX.X = Xo + width / 2 - 100
                 ' AvgValue is pulses per hour, so dividing by the constant gives kW directly.
                 g.DrawString("avg= " + (AvgValue / ImpFactor).ToString("#0.0") + " kW", FontDesc, b, posX, drawFormat)
-                posX.X = 36 + width / 2 + 40
+                posX.X = Xo + width / 2 + 40
                 g.DrawString("max= " + (MaxValue / (ImpFactor / 60)).ToString("#0.0") + " kW", FontDesc, b, posX, drawFormat)
-                posX.X = 36 + width / 2 + 180
+                posX.X = Xo + width / 2 + 180
                 g.DrawString("∑= " + (TotalValue / ImpFactor).ToString("#0.0") + " kWh", FontDesc, b, posX, drawFormat)
             Case 1
-                posX.X = 36 + width / 2 - 240
+                posX.X = Xo + width / 2 - 240
                 g.DrawString("min= " + (MinValue / (ImpFactor / 60)).ToString("#0.00") + " m³/h", FontDesc, b, posX, drawFormat)
-                posX.X = 36 + width / 2 - 100
+                posX.X = Xo + width / 2 - 100
                 g.DrawString("avg= " + (AvgValue / ImpFactor).ToString("#0.00") + " m³/h", FontDesc, b, posX, drawFormat)
-                posX.X = 36 + width / 2 + 40
+                posX.X = Xo + width / 2 + 40
                 g.DrawString("max= " + (MaxValue / (ImpFactor / 60)).ToString("#0.00") + " m³/h", FontDesc, b, posX, drawFormat)
-                posX.X = 36 + width / 2 + 180
+                posX.X = Xo + width / 2 + 180
                 g.DrawString("∑= " + (TotalValue / ImpFactor).ToString("#0.00") + " m³", FontDesc, b, posX, drawFormat)
             Case Else
-                posX.X = 36 + width / 2 - 240
+                posX.X = Xo + width / 2 - 240
                 g.DrawString("min= " + MinValue.ToString("#0") + " imp/min.", FontDesc, b, posX, drawFormat)
-                posX.X = 36 + width / 2 - 100
+                posX.X = Xo + width / 2 - 100
                 ' AvgValue is per hour, and dividing by 60 gives pulses per minute.
                 g.DrawString("avg= " + (AvgValue / 60).ToString("#0.0") + " imp/min.", FontDesc, b, posX, drawFormat)
-                posX.X = 36 + width / 2 + 40
+                posX.X = Xo + width / 2 + 40
                 g.DrawString("max= " + MaxValue.ToString("#0") + " imp/min.", FontDesc, b, posX, drawFormat)
-                posX.X = 36 + width / 2 + 180
+                posX.X = Xo + width / 2 + 180
                 g.DrawString("∑= " + TotalValue.ToString("#0") + " imp", FontDesc, b, posX, drawFormat)
         End Select
-        posX.X = 36
+        posX.X = Xo
         g.DrawString(Me.Text, FontDesc, b, posX, drawFormat)
-        posX.X = 36 + width - 70
+        posX.X = Xo + width - 70
         g.DrawString(lblDate.Text, FontDesc, b, posX, drawFormat)
     End Sub
 

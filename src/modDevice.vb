@@ -8,7 +8,7 @@
 Module modDevice
     Public EnergyFactor As UInt16 'pulse constant, low 14 bits of the setting word
     Public EnergyUnit As Byte '0 kWh, 1 m3, else plain pulses
-    Const CommandUuid As String = "0000CB4C5EFD45BEB5BE158DF376D8AD"
+    Public Const CommandUuid As String = "0000CB4C5EFD45BEB5BE158DF376D8AD"
 
     Sub ReadNames()
         If ReadByUuid("2A00", 1, 65535) > 0 Then CurrDevice.Name = Text.Encoding.UTF8.GetString(CharacteristicValue)

@@ -99,7 +99,7 @@ Module modMain
         Dim data(65535) As Byte, value As Byte(), handle As UShort
         Dim total As UInteger, fName As String
         Dim now As Date = Date.Now
-        If ReadByUuid("0000CB4C5EFD45BEB5BE158DF376D8AD", 1, 65535) < 0 Then Return False
+        If ReadByUuid(CommandUuid, 1, 65535) < 0 Then Return False
         handle = CharacteristicHandle
         value = New Byte() {&H7, &H1, &H20, &H0}
         If WriteAck(handle, value, 3000) <> 1 Then Return False

@@ -38,7 +38,7 @@ Module modRadio
         Dim handle As UShort
         Select Case uuid
             Case "2A00" : handle = NameHandle
-            Case "0000CB4C5EFD45BEB5BE158DF376D8AD" : handle = CommandHandle
+            Case CommandUuid : handle = CommandHandle
             Case Else : Return -1
         End Select
         If handle < first OrElse handle > last Then Return -1
