@@ -41,10 +41,10 @@ Module modMain
     End Sub
 
     Sub FileExport(ByVal devName As String, ByVal csvFile As String)
-        Dim nFile = FilePath & "\" & devName
-        Dim aFiles() As String = IO.Directory.GetFiles(nFile)
+        Dim folder = FilePath & "\" & devName
+        Dim aFiles() As String = IO.Directory.GetFiles(folder)
         Dim line, eTime As String
-        Dim dName As Date
+        Dim day As Date
         Dim total As UInteger
         Dim data() As String
         Dim sWrite As StreamWriter
@@ -60,8 +60,8 @@ Module modMain
         Try
             For Each iFile In aFiles
                 If InStr(iFile, ".csv") > 0 Then
-                    dName = getDate(iFile)
-                    eTime = dName.ToString("yyyy-MM-dd ") 'time stamp
+                    day = getDate(iFile)
+                    eTime = day.ToString("yyyy-MM-dd ") 'time stamp
                     FileOpen(1, iFile, OpenMode.Input)
                     Do While Not EOF(1)
                         line = LineInput(1)
